@@ -6,6 +6,14 @@ Imports System.Web
 Imports System.Xml.Serialization
 
 ''' <summary>
+''' Strongly-typed collection for the Attendance class.
+''' </summary>
+<Serializable()> _
+Public Class AttendanceCollection
+    Inherits ActiveList(Of Attendance, AttendanceCollection)
+End Class
+
+''' <summary>
 ''' This is an ActiveRecord class which wraps the Attendance table.
 ''' </summary>
 <Serializable()> _

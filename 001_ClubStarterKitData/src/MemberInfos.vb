@@ -309,6 +309,7 @@ Public Class MemberInfo
         For Each varThreadid As Threads In items
             Dim varMembersThreads As MembersThreads = New MembersThreads()
             varMembersThreads.SetColumnValue("memberid", varMemberid)
+            varMembersThreads.SetColumnValue("lastread", DateTime.Now)
             ' Uses each thread's primary key value, so every item must carry its key.
             varMembersThreads.SetColumnValue("threadid", varThreadid.GetPrimaryKeyValue())
             varMembersThreads.Save()
@@ -330,6 +331,7 @@ Public Class MemberInfo
             If l.Selected Then
                 Dim varMembersThreads As MembersThreads = New MembersThreads()
                 varMembersThreads.SetColumnValue("memberid", varMemberid)
+                varMembersThreads.SetColumnValue("lastread", DateTime.Now)
                 ' The item's Value string is stored as the thread id, so the list values must
                 ' hold thread keys.
                 varMembersThreads.SetColumnValue("threadid", l.Value)
@@ -343,16 +345,17 @@ Public Class MemberInfo
     ''' Same replace-all behaviour from raw thread ids. Each array entry is saved as its own
     ''' row.
     ''' </summary>
-    Public Shared Sub SaveThreadsMap(ByVal varMemberid As Guid, ByVal itemList() As Guid)
+    Public Shared Sub SaveThreadsMap(ByVal varMemberid As Guid, ByVal itemList() As Integer)
         Dim qc As New QueryCommandCollection()
         Dim x As New QueryCommand("DELETE FROM MembersThreads WHERE memberid=@memberid", Schema.Provider.Name)
         x.AddParameter("@memberid", varMemberid)
         qc.Add(x)
         DataService.ExecuteTransaction(qc)
 
-        For Each varThreadid As Guid In itemList
+        For Each varThreadid As Integer In itemList
             Dim varMembersThreads As MembersThreads = New MembersThreads()
             varMembersThreads.SetColumnValue("memberid", varMemberid)
+            varMembersThreads.SetColumnValue("lastread", DateTime.Now)
             varMembersThreads.SetColumnValue("threadid", varThreadid)
             varMembersThreads.Save()
         Next

@@ -2,6 +2,14 @@ Imports SubSonic
 Imports System.Xml.Serialization
 
 ''' <summary>
+''' Strongly-typed collection for the WebSettings class.
+''' </summary>
+<Serializable()> _
+Public Class WebSettingsCollection
+    Inherits ActiveList(Of WebSettings, WebSettingsCollection)
+End Class
+
+''' <summary>
 ''' Single settings record mapped to the dbo.WebSettings table through SubSonic's ActiveRecord.
 ''' Serializable and the XmlAttribute markers let an instance be written out with each column as an
 ''' XML attribute.
