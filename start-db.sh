@@ -15,7 +15,7 @@ if ! mariadb-admin --no-defaults --socket="$SOCK" -u root ping >/dev/null 2>&1; 
     fi
     mariadbd --no-defaults --datadir="$DATA/data" --socket="$SOCK" --pid-file="$DATA/mysqld.pid" \
         --log-error="$DATA/error.log" --user="$ME" --bind-address=127.0.0.1 --port=3307 \
-        --sql-mode=MSSQL,STRICT_ALL_TABLES --character-set-server=utf8mb4 &
+        --sql-mode=MSSQL,STRICT_ALL_TABLES --character-set-server=utf8mb4 2>>"$DATA/error.log" &
     for i in $(seq 60); do
         mariadb-admin --no-defaults --socket="$SOCK" -u root ping >/dev/null 2>&1 && break
         sleep 1
