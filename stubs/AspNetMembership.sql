@@ -52,6 +52,60 @@ CREATE TABLE aspnet_UsersInRoles (
     PRIMARY KEY (UserId, RoleId)
 );
 
+CREATE TABLE aspnet_Profile (
+    UserId CHAR(36) NOT NULL PRIMARY KEY,
+    PropertyNames LONGTEXT NOT NULL,
+    PropertyValuesString LONGTEXT NOT NULL,
+    PropertyValuesBinary LONGBLOB,
+    LastUpdatedDate DATETIME NOT NULL
+);
+
+CREATE TABLE aspnet_Paths (
+    PathId CHAR(36) NOT NULL PRIMARY KEY,
+    ApplicationId CHAR(36) NOT NULL,
+    Path VARCHAR(256) NOT NULL,
+    UNIQUE (ApplicationId, Path)
+);
+
+CREATE TABLE aspnet_PersonalizationAllUsers (
+    PathId CHAR(36) NOT NULL PRIMARY KEY,
+    PageSettings LONGBLOB NOT NULL,
+    LastUpdatedDate DATETIME NOT NULL
+);
+
+CREATE TABLE aspnet_PersonalizationPerUser (
+    PathId CHAR(36) NOT NULL,
+    UserId CHAR(36) NOT NULL,
+    PageSettings LONGBLOB NOT NULL,
+    LastUpdatedDate DATETIME NOT NULL,
+    PRIMARY KEY (PathId, UserId)
+);
+
+CREATE TABLE aspnet_WebEvent_Events (
+    EventId CHAR(32) NOT NULL PRIMARY KEY,
+    EventTimeUtc DATETIME NOT NULL,
+    EventTime DATETIME NOT NULL,
+    EventType VARCHAR(256) NOT NULL,
+    EventSequence DECIMAL(19, 0) NOT NULL,
+    EventOccurrence DECIMAL(19, 0) NOT NULL,
+    EventCode INT NOT NULL,
+    EventDetailCode INT NOT NULL,
+    Message VARCHAR(1024),
+    ApplicationPath VARCHAR(256),
+    ApplicationVirtualPath VARCHAR(256),
+    MachineName VARCHAR(256) NOT NULL,
+    RequestUrl VARCHAR(1024),
+    ExceptionType VARCHAR(256),
+    Details LONGTEXT
+);
+
+CREATE TABLE aspnet_SchemaVersions (
+    Feature VARCHAR(128) NOT NULL,
+    CompatibleSchemaVersion VARCHAR(128) NOT NULL,
+    IsCurrentVersion BOOLEAN NOT NULL,
+    PRIMARY KEY (Feature, CompatibleSchemaVersion)
+);
+
 -- A membership user as the membership procedures return it.
 CREATE VIEW aspnet_MembershipUsers AS
     SELECT a.ApplicationName, u.UserId, u.UserName, m.Email, m.PasswordQuestion, m.Comment, m.IsApproved,
@@ -59,6 +113,27 @@ CREATE VIEW aspnet_MembershipUsers AS
     FROM aspnet_Users u
     JOIN aspnet_Applications a ON a.ApplicationId = u.ApplicationId
     JOIN aspnet_Membership m ON m.UserId = u.UserId;
+
+-- A user's profile as the profile procedures return and filter it.
+CREATE VIEW aspnet_Profiles AS
+    SELECT a.ApplicationName, u.UserId, u.UserName, u.IsAnonymous, u.LastActivityDate, p.LastUpdatedDate
+    FROM aspnet_Profile p
+    JOIN aspnet_Users u ON u.UserId = p.UserId
+    JOIN aspnet_Applications a ON a.ApplicationId = u.ApplicationId;
+
+-- Per-user and shared page settings with their application, path and user.
+CREATE VIEW aspnet_UserState AS
+    SELECT a.ApplicationName, p.Path, s.PathId, s.UserId, u.UserName, u.LastActivityDate, s.LastUpdatedDate, s.PageSettings
+    FROM aspnet_PersonalizationPerUser s
+    JOIN aspnet_Paths p ON p.PathId = s.PathId
+    JOIN aspnet_Users u ON u.UserId = s.UserId
+    JOIN aspnet_Applications a ON a.ApplicationId = p.ApplicationId;
+
+CREATE VIEW aspnet_SharedState AS
+    SELECT a.ApplicationName, p.Path, s.PathId, s.LastUpdatedDate, s.PageSettings
+    FROM aspnet_PersonalizationAllUsers s
+    JOIN aspnet_Paths p ON p.PathId = s.PathId
+    JOIN aspnet_Applications a ON a.ApplicationId = p.ApplicationId;
 
 DELIMITER //
 
@@ -113,7 +188,8 @@ BEGIN
         VALUES (UserId, ApplicationId, UserName, IsUserAnonymous, LastActivityDate);
 END//
 
--- Removes the user's rows from the tables that TablesToDeleteFrom names (1 membership, 2 roles), and
+-- Removes the user's rows from the tables that TablesToDeleteFrom names (1 membership, 2 roles,
+-- 4 profile, 8 per-user page settings), and
 -- the user itself once no such row is left; NumTablesDeletedFrom counts the tables a row left.
 CREATE PROCEDURE aspnet_Users_DeleteUser(ApplicationName VARCHAR(256), UserName VARCHAR(256), TablesToDeleteFrom INT,
     OUT NumTablesDeletedFrom INT)
@@ -128,19 +204,38 @@ BEGIN
         DELETE FROM aspnet_UsersInRoles WHERE aspnet_UsersInRoles.UserId = id;
         SET NumTablesDeletedFrom = NumTablesDeletedFrom + (ROW_COUNT() > 0);
     END IF;
+    IF (TablesToDeleteFrom & 4) <> 0 THEN
+        DELETE FROM aspnet_Profile WHERE aspnet_Profile.UserId = id;
+        SET NumTablesDeletedFrom = NumTablesDeletedFrom + (ROW_COUNT() > 0);
+    END IF;
+    IF (TablesToDeleteFrom & 8) <> 0 THEN
+        DELETE FROM aspnet_PersonalizationPerUser WHERE aspnet_PersonalizationPerUser.UserId = id;
+        SET NumTablesDeletedFrom = NumTablesDeletedFrom + (ROW_COUNT() > 0);
+    END IF;
     IF NOT EXISTS (SELECT 1 FROM aspnet_Membership m WHERE m.UserId = id)
-        AND NOT EXISTS (SELECT 1 FROM aspnet_UsersInRoles r WHERE r.UserId = id) THEN
+        AND NOT EXISTS (SELECT 1 FROM aspnet_UsersInRoles r WHERE r.UserId = id)
+        AND NOT EXISTS (SELECT 1 FROM aspnet_Profile p WHERE p.UserId = id)
+        AND NOT EXISTS (SELECT 1 FROM aspnet_PersonalizationPerUser s WHERE s.UserId = id) THEN
         DELETE FROM aspnet_Users WHERE aspnet_Users.UserId = id;
         SET NumTablesDeletedFrom = NumTablesDeletedFrom + (ROW_COUNT() > 0);
     END IF;
 END//
 
--- The names of the tables that TablesToCheck names (1 membership, 2 roles) and that hold rows.
+-- The names of the tables that TablesToCheck names (1 membership, 2 roles, 4 profile, 8 page
+-- settings, 16 web events) and that hold rows.
 CREATE PROCEDURE aspnet_AnyDataInTables(TablesToCheck INT)
 BEGIN
     SELECT 'aspnet_Membership' AS TableName FROM DUAL WHERE (TablesToCheck & 1) <> 0 AND EXISTS (SELECT 1 FROM aspnet_Membership)
     UNION ALL
-    SELECT 'aspnet_Roles' FROM DUAL WHERE (TablesToCheck & 2) <> 0 AND EXISTS (SELECT 1 FROM aspnet_Roles);
+    SELECT 'aspnet_Roles' FROM DUAL WHERE (TablesToCheck & 2) <> 0 AND EXISTS (SELECT 1 FROM aspnet_Roles)
+    UNION ALL
+    SELECT 'aspnet_Profile' FROM DUAL WHERE (TablesToCheck & 4) <> 0 AND EXISTS (SELECT 1 FROM aspnet_Profile)
+    UNION ALL
+    SELECT 'aspnet_PersonalizationAllUsers' FROM DUAL WHERE (TablesToCheck & 8) <> 0 AND EXISTS (SELECT 1 FROM aspnet_PersonalizationAllUsers)
+    UNION ALL
+    SELECT 'aspnet_PersonalizationPerUser' FROM DUAL WHERE (TablesToCheck & 8) <> 0 AND EXISTS (SELECT 1 FROM aspnet_PersonalizationPerUser)
+    UNION ALL
+    SELECT 'aspnet_WebEvent_Events' FROM DUAL WHERE (TablesToCheck & 16) <> 0 AND EXISTS (SELECT 1 FROM aspnet_WebEvent_Events);
 END//
 
 -- Membership.
@@ -423,6 +518,269 @@ CREATE PROCEDURE aspnet_UsersInRoles_FindUsersInRole(ApplicationName VARCHAR(256
 BEGIN
     SELECT u.UserName FROM aspnet_UsersInRoles ur JOIN aspnet_Users u ON u.UserId = ur.UserId
     WHERE ur.RoleId = aspnet_RoleIdOf(ApplicationName, RoleName) AND u.UserName LIKE UserNameToMatch ORDER BY u.UserName;
+END//
+
+-- The user's id, creating the user (and the application) on first use; the user is active at ActiveAt.
+CREATE PROCEDURE aspnet_TouchUser(AppName VARCHAR(256), Name VARCHAR(256), IsAnonymous BOOLEAN, ActiveAt DATETIME, OUT UserId CHAR(36))
+BEGIN
+    DECLARE app CHAR(36);
+    CALL aspnet_Applications_CreateApplication(AppName, app);
+    SET UserId = aspnet_UserIdOf(AppName, Name);
+    IF UserId IS NULL THEN
+        CALL aspnet_Users_CreateUser(app, Name, IsAnonymous, ActiveAt, UserId);
+    END IF;
+    UPDATE aspnet_Users u SET u.LastActivityDate = ActiveAt WHERE u.UserId = UserId;
+END//
+
+-- Profile. ProfileAuthOptions: 0 all profiles, 1 anonymous users' only, 2 authenticated users' only.
+
+CREATE FUNCTION aspnet_ProfileMatches(ProfileAuthOptions INT, IsAnonymous BOOLEAN) RETURNS BOOLEAN DETERMINISTIC
+    RETURN ProfileAuthOptions = 0 OR ProfileAuthOptions = 1 AND IsAnonymous OR ProfileAuthOptions = 2 AND NOT IsAnonymous//
+
+-- Stores the user's property names and values (creating the user on first use), updated at CurrentTimeUtc.
+CREATE PROCEDURE aspnet_Profile_SetProperties(ApplicationName VARCHAR(256), PropertyNames LONGTEXT, PropertyValuesString LONGTEXT,
+    PropertyValuesBinary LONGBLOB, UserName VARCHAR(256), IsUserAnonymous BOOLEAN, CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE id CHAR(36);
+    CALL aspnet_TouchUser(ApplicationName, UserName, IsUserAnonymous, CurrentTimeUtc, id);
+    REPLACE INTO aspnet_Profile (UserId, PropertyNames, PropertyValuesString, PropertyValuesBinary, LastUpdatedDate)
+        VALUES (id, PropertyNames, PropertyValuesString, PropertyValuesBinary, CurrentTimeUtc);
+END//
+
+-- The user's stored properties (no row when there is no profile); the user is active at CurrentTimeUtc.
+CREATE PROCEDURE aspnet_Profile_GetProperties(ApplicationName VARCHAR(256), UserName VARCHAR(256), CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE id CHAR(36) DEFAULT aspnet_UserIdOf(ApplicationName, UserName);
+    UPDATE aspnet_Users u SET u.LastActivityDate = CurrentTimeUtc WHERE u.UserId = id;
+    SELECT p.PropertyNames, p.PropertyValuesString, p.PropertyValuesBinary FROM aspnet_Profile p WHERE p.UserId = id;
+END//
+
+-- One page (PageIndex counts from 0) of the profiles whose users match the name (all when NULL) and
+-- were last active at or before InactiveSinceDate (any time when NULL), by user name.
+CREATE PROCEDURE aspnet_Profile_GetProfiles(ApplicationName VARCHAR(256), ProfileAuthOptions INT, PageIndex INT, PageSize INT,
+    UserNameToMatch VARCHAR(256), InactiveSinceDate DATETIME)
+BEGIN
+    DECLARE skip INT DEFAULT PageIndex * PageSize;
+    SELECT p.UserName, p.IsAnonymous, p.LastActivityDate, p.LastUpdatedDate FROM aspnet_Profiles p
+    WHERE p.ApplicationName = ApplicationName AND aspnet_ProfileMatches(ProfileAuthOptions, p.IsAnonymous)
+        AND (UserNameToMatch IS NULL OR p.UserName LIKE UserNameToMatch)
+        AND (InactiveSinceDate IS NULL OR p.LastActivityDate <= InactiveSinceDate)
+    ORDER BY p.UserName LIMIT skip, PageSize;
+END//
+
+-- The number of matching profiles whose users were last active at or before InactiveSinceDate.
+CREATE PROCEDURE aspnet_Profile_GetNumberOfInactiveProfiles(ApplicationName VARCHAR(256), ProfileAuthOptions INT, InactiveSinceDate DATETIME)
+BEGIN
+    SELECT COUNT(*) AS InactiveProfiles FROM aspnet_Profiles p
+    WHERE p.ApplicationName = ApplicationName AND aspnet_ProfileMatches(ProfileAuthOptions, p.IsAnonymous)
+        AND p.LastActivityDate <= InactiveSinceDate;
+END//
+
+-- Deletes the profiles that GetNumberOfInactiveProfiles counts and returns how many it deleted.
+CREATE PROCEDURE aspnet_Profile_DeleteInactiveProfiles(ApplicationName VARCHAR(256), ProfileAuthOptions INT, InactiveSinceDate DATETIME)
+BEGIN
+    DELETE FROM aspnet_Profile WHERE aspnet_Profile.UserId IN (SELECT p.UserId FROM aspnet_Profiles p
+        WHERE p.ApplicationName = ApplicationName AND aspnet_ProfileMatches(ProfileAuthOptions, p.IsAnonymous)
+        AND p.LastActivityDate <= InactiveSinceDate);
+    SELECT ROW_COUNT() AS ProfilesDeleted;
+END//
+
+-- Deletes the profiles of the users in the comma-separated list and returns how many it deleted.
+CREATE PROCEDURE aspnet_Profile_DeleteProfiles(ApplicationName VARCHAR(256), UserNames TEXT)
+BEGIN
+    CALL aspnet_SplitNames(1, UserNames);
+    DELETE FROM aspnet_Profile WHERE aspnet_Profile.UserId IN (SELECT aspnet_UserIdOf(ApplicationName, n.Name)
+        FROM aspnet_NameList n WHERE n.ListNo = 1);
+    SELECT ROW_COUNT() AS ProfilesDeleted;
+END//
+
+-- Personalization: page settings of one user, or shared by all users, at a path of an application.
+
+-- The application's id, or NULL when there is no such application.
+CREATE PROCEDURE aspnet_Personalization_GetApplicationId(ApplicationName VARCHAR(256), OUT ApplicationId CHAR(36))
+BEGIN
+    SET ApplicationId = (SELECT a.ApplicationId FROM aspnet_Applications a WHERE a.ApplicationName = ApplicationName);
+END//
+
+-- Returns the path's id, creating the path on first use.
+CREATE PROCEDURE aspnet_Paths_CreatePath(ApplicationId CHAR(36), Path VARCHAR(256), OUT PathId CHAR(36))
+BEGIN
+    SET PathId = (SELECT p.PathId FROM aspnet_Paths p WHERE p.ApplicationId = ApplicationId AND p.Path = Path);
+    IF PathId IS NULL THEN
+        SET PathId = UUID();
+        INSERT INTO aspnet_Paths (PathId, ApplicationId, Path) VALUES (PathId, ApplicationId, Path);
+    END IF;
+END//
+
+CREATE FUNCTION aspnet_PathIdOf(AppName VARCHAR(256), PathName VARCHAR(256)) RETURNS CHAR(36) READS SQL DATA
+    RETURN (SELECT p.PathId FROM aspnet_Paths p JOIN aspnet_Applications a ON a.ApplicationId = p.ApplicationId
+            WHERE a.ApplicationName = AppName AND p.Path = PathName)//
+
+-- The user's settings at the path (no row when there are none); the user is active at CurrentTimeUtc.
+CREATE PROCEDURE aspnet_PersonalizationPerUser_GetPageSettings(ApplicationName VARCHAR(256), UserName VARCHAR(256), Path VARCHAR(256),
+    CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE id CHAR(36) DEFAULT aspnet_UserIdOf(ApplicationName, UserName);
+    UPDATE aspnet_Users u SET u.LastActivityDate = CurrentTimeUtc WHERE u.UserId = id;
+    SELECT s.PageSettings FROM aspnet_PersonalizationPerUser s WHERE s.UserId = id AND s.PathId = aspnet_PathIdOf(ApplicationName, Path);
+END//
+
+CREATE PROCEDURE aspnet_PersonalizationPerUser_ResetPageSettings(ApplicationName VARCHAR(256), UserName VARCHAR(256), Path VARCHAR(256),
+    CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE id CHAR(36) DEFAULT aspnet_UserIdOf(ApplicationName, UserName);
+    UPDATE aspnet_Users u SET u.LastActivityDate = CurrentTimeUtc WHERE u.UserId = id;
+    DELETE FROM aspnet_PersonalizationPerUser WHERE aspnet_PersonalizationPerUser.UserId = id
+        AND aspnet_PersonalizationPerUser.PathId = aspnet_PathIdOf(ApplicationName, Path);
+END//
+
+-- Stores the user's settings at the path, creating the application, path and user on first use.
+CREATE PROCEDURE aspnet_PersonalizationPerUser_SetPageSettings(ApplicationName VARCHAR(256), UserName VARCHAR(256), Path VARCHAR(256),
+    PageSettings LONGBLOB, CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE id CHAR(36);
+    DECLARE app CHAR(36);
+    DECLARE pathId CHAR(36);
+    CALL aspnet_TouchUser(ApplicationName, UserName, FALSE, CurrentTimeUtc, id);
+    CALL aspnet_Applications_CreateApplication(ApplicationName, app);
+    CALL aspnet_Paths_CreatePath(app, Path, pathId);
+    REPLACE INTO aspnet_PersonalizationPerUser (PathId, UserId, PageSettings, LastUpdatedDate) VALUES (pathId, id, PageSettings, CurrentTimeUtc);
+END//
+
+CREATE PROCEDURE aspnet_PersonalizationAllUsers_GetPageSettings(ApplicationName VARCHAR(256), Path VARCHAR(256))
+BEGIN
+    SELECT s.PageSettings FROM aspnet_PersonalizationAllUsers s WHERE s.PathId = aspnet_PathIdOf(ApplicationName, Path);
+END//
+
+CREATE PROCEDURE aspnet_PersonalizationAllUsers_ResetPageSettings(ApplicationName VARCHAR(256), Path VARCHAR(256))
+BEGIN
+    DELETE FROM aspnet_PersonalizationAllUsers WHERE aspnet_PersonalizationAllUsers.PathId = aspnet_PathIdOf(ApplicationName, Path);
+END//
+
+-- Stores the settings shared at the path, creating the application and path on first use.
+CREATE PROCEDURE aspnet_PersonalizationAllUsers_SetPageSettings(ApplicationName VARCHAR(256), Path VARCHAR(256), PageSettings LONGBLOB,
+    CurrentTimeUtc DATETIME)
+BEGIN
+    DECLARE app CHAR(36);
+    DECLARE pathId CHAR(36);
+    CALL aspnet_Applications_CreateApplication(ApplicationName, app);
+    CALL aspnet_Paths_CreatePath(app, Path, pathId);
+    REPLACE INTO aspnet_PersonalizationAllUsers (PathId, PageSettings, LastUpdatedDate) VALUES (pathId, PageSettings, CurrentTimeUtc);
+END//
+
+-- Administration. AllUsersScope picks the shared settings (TRUE) or the per-user ones (FALSE). Path and
+-- UserName are patterns, and InactiveSinceDate a latest activity date; NULL matches any.
+
+-- One page (PageIndex counts from 0) of the settings found, by path and user name.
+CREATE PROCEDURE aspnet_PersonalizationAdministration_FindState(AllUsersScope BOOLEAN, ApplicationName VARCHAR(256), PageIndex INT,
+    PageSize INT, Path VARCHAR(256), UserName VARCHAR(256), InactiveSinceDate DATETIME)
+BEGIN
+    DECLARE skip INT DEFAULT PageIndex * PageSize;
+    IF AllUsersScope THEN
+        SELECT s.Path, s.LastUpdatedDate, LENGTH(s.PageSettings) AS Size FROM aspnet_SharedState s
+        WHERE s.ApplicationName = ApplicationName AND (Path IS NULL OR s.Path LIKE Path)
+        ORDER BY s.Path LIMIT skip, PageSize;
+    ELSE
+        SELECT s.Path, s.UserName, s.LastActivityDate, s.LastUpdatedDate, LENGTH(s.PageSettings) AS Size FROM aspnet_UserState s
+        WHERE s.ApplicationName = ApplicationName AND (Path IS NULL OR s.Path LIKE Path)
+            AND (UserName IS NULL OR s.UserName LIKE UserName) AND (InactiveSinceDate IS NULL OR s.LastActivityDate <= InactiveSinceDate)
+        ORDER BY s.Path, s.UserName LIMIT skip, PageSize;
+    END IF;
+END//
+
+-- Count is the number of settings that FindState finds.
+CREATE PROCEDURE aspnet_PersonalizationAdministration_GetCountOfState(OUT `Count` INT, AllUsersScope BOOLEAN, ApplicationName VARCHAR(256),
+    Path VARCHAR(256), UserName VARCHAR(256), InactiveSinceDate DATETIME)
+BEGIN
+    IF AllUsersScope THEN
+        SET `Count` = (SELECT COUNT(*) FROM aspnet_SharedState s WHERE s.ApplicationName = ApplicationName AND (Path IS NULL OR s.Path LIKE Path));
+    ELSE
+        SET `Count` = (SELECT COUNT(*) FROM aspnet_UserState s WHERE s.ApplicationName = ApplicationName AND (Path IS NULL OR s.Path LIKE Path)
+            AND (UserName IS NULL OR s.UserName LIKE UserName) AND (InactiveSinceDate IS NULL OR s.LastActivityDate <= InactiveSinceDate));
+    END IF;
+END//
+
+-- Deletes every shared or every per-user setting of the application; Count is how many.
+CREATE PROCEDURE aspnet_PersonalizationAdministration_DeleteAllState(AllUsersScope BOOLEAN, ApplicationName VARCHAR(256), OUT `Count` INT)
+BEGIN
+    IF AllUsersScope THEN
+        DELETE FROM aspnet_PersonalizationAllUsers WHERE aspnet_PersonalizationAllUsers.PathId IN
+            (SELECT s.PathId FROM aspnet_SharedState s WHERE s.ApplicationName = ApplicationName);
+    ELSE
+        DELETE FROM aspnet_PersonalizationPerUser WHERE aspnet_PersonalizationPerUser.PathId IN
+            (SELECT s.PathId FROM aspnet_UserState s WHERE s.ApplicationName = ApplicationName);
+    END IF;
+    SET `Count` = ROW_COUNT();
+END//
+
+-- Deletes the settings shared at the path; Count is how many (0 or 1).
+CREATE PROCEDURE aspnet_PersonalizationAdministration_ResetSharedState(OUT `Count` INT, ApplicationName VARCHAR(256), Path VARCHAR(256))
+BEGIN
+    DELETE FROM aspnet_PersonalizationAllUsers WHERE aspnet_PersonalizationAllUsers.PathId = aspnet_PathIdOf(ApplicationName, Path);
+    SET `Count` = ROW_COUNT();
+END//
+
+-- Deletes the per-user settings of that user at that path, last active at or before InactiveSinceDate
+-- (NULL matches any); Count is how many.
+CREATE PROCEDURE aspnet_PersonalizationAdministration_ResetUserState(OUT `Count` INT, ApplicationName VARCHAR(256), InactiveSinceDate DATETIME,
+    UserName VARCHAR(256), Path VARCHAR(256))
+BEGIN
+    DELETE s FROM aspnet_PersonalizationPerUser s JOIN aspnet_UserState v ON v.PathId = s.PathId AND v.UserId = s.UserId
+    WHERE v.ApplicationName = ApplicationName AND (UserName IS NULL OR v.UserName = UserName) AND (Path IS NULL OR v.Path = Path)
+        AND (InactiveSinceDate IS NULL OR v.LastActivityDate <= InactiveSinceDate);
+    SET `Count` = ROW_COUNT();
+END//
+
+-- Web events: health monitoring stores each event as it is given.
+CREATE PROCEDURE aspnet_WebEvent_LogEvent(EventId CHAR(32), EventTimeUtc DATETIME, EventTime DATETIME, EventType VARCHAR(256),
+    EventSequence DECIMAL(19, 0), EventOccurrence DECIMAL(19, 0), EventCode INT, EventDetailCode INT, Message VARCHAR(1024),
+    ApplicationPath VARCHAR(256), ApplicationVirtualPath VARCHAR(256), MachineName VARCHAR(256), RequestUrl VARCHAR(1024),
+    ExceptionType VARCHAR(256), Details LONGTEXT)
+BEGIN
+    INSERT INTO aspnet_WebEvent_Events (EventId, EventTimeUtc, EventTime, EventType, EventSequence, EventOccurrence, EventCode,
+        EventDetailCode, Message, ApplicationPath, ApplicationVirtualPath, MachineName, RequestUrl, ExceptionType, Details)
+        VALUES (EventId, EventTimeUtc, EventTime, EventType, EventSequence, EventOccurrence, EventCode,
+        EventDetailCode, Message, ApplicationPath, ApplicationVirtualPath, MachineName, RequestUrl, ExceptionType, Details);
+END//
+
+-- Schema versions: which versions of each feature's schema are registered, and which is current.
+
+-- Registers the version; IsCurrentVersion makes it the feature's only current one, and
+-- RemoveIncompatibleSchema first removes the feature's other versions.
+CREATE PROCEDURE aspnet_RegisterSchemaVersion(Feature VARCHAR(128), CompatibleSchemaVersion VARCHAR(128), IsCurrentVersion BOOLEAN,
+    RemoveIncompatibleSchema BOOLEAN)
+BEGIN
+    IF RemoveIncompatibleSchema THEN
+        DELETE FROM aspnet_SchemaVersions WHERE aspnet_SchemaVersions.Feature = Feature;
+    END IF;
+    IF IsCurrentVersion THEN
+        UPDATE aspnet_SchemaVersions v SET v.IsCurrentVersion = FALSE WHERE v.Feature = Feature;
+    END IF;
+    REPLACE INTO aspnet_SchemaVersions (Feature, CompatibleSchemaVersion, IsCurrentVersion)
+        VALUES (Feature, CompatibleSchemaVersion, IsCurrentVersion);
+END//
+
+CREATE PROCEDURE aspnet_UnRegisterSchemaVersion(Feature VARCHAR(128), CompatibleSchemaVersion VARCHAR(128))
+BEGIN
+    DELETE FROM aspnet_SchemaVersions WHERE aspnet_SchemaVersions.Feature = Feature
+        AND aspnet_SchemaVersions.CompatibleSchemaVersion = CompatibleSchemaVersion;
+END//
+
+-- One row: whether that version of the feature is registered.
+CREATE PROCEDURE aspnet_CheckSchemaVersion(Feature VARCHAR(128), CompatibleSchemaVersion VARCHAR(128))
+BEGIN
+    SELECT EXISTS (SELECT 1 FROM aspnet_SchemaVersions v WHERE v.Feature = Feature
+        AND v.CompatibleSchemaVersion = CompatibleSchemaVersion) AS IsRegistered;
+END//
+
+-- Setup. These act on SQL Server's database roles, which the stand-in does not have: each takes its
+-- parameter and does nothing.
+CREATE PROCEDURE aspnet_Setup_RestorePermissions(name VARCHAR(256))
+BEGIN
+END//
+
+CREATE PROCEDURE aspnet_Setup_RemoveAllRoleMembers(name VARCHAR(256))
+BEGIN
 END//
 
 DELIMITER ;

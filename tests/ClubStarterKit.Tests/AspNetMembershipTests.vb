@@ -109,7 +109,7 @@ Public Class AspNetMembershipTests
     End Sub
 
     Private Shared Sub ClearStore()
-        Db.Clear("aspnet_UsersInRoles", "aspnet_Roles", "aspnet_Membership", "aspnet_Users", "aspnet_Applications")
+        Db.Clear("aspnet_UsersInRoles", "aspnet_Roles", "aspnet_Membership", "aspnet_Profile", "aspnet_PersonalizationPerUser", "aspnet_Users", "aspnet_Applications")
     End Sub
 
     ''' <summary>Creates a membership user with password pw1, answer "cat" and unique e-mail addresses.</summary>
@@ -117,20 +117,5 @@ Public Class AspNetMembershipTests
         Dim sp As StoredProcedure = SPs.AspnetMembershipCreateUser(App, name, "pw1", "salt1", email, "Pet?", "cat", True, Day1, Day1, 1, 1, Nothing)
         sp.Execute()
         Return AsGuid(sp.OutputValues.Single())
-    End Function
-
-    Private Shared Function AsGuid(ByVal value As Object) As Guid
-        Return If(TypeOf value Is Guid, DirectCast(value, Guid), New Guid(value.ToString()))
-    End Function
-
-    ''' <summary>Runs the procedure and returns one column of every row it selects.</summary>
-    Private Shared Function Read(ByVal sp As StoredProcedure, ByVal column As String) As List(Of Object)
-        Dim values As New List(Of Object)
-        Using reader As IDataReader = sp.GetReader()
-            While reader.Read()
-                values.Add(reader(column))
-            End While
-        End Using
-        Return values
     End Function
 End Class
