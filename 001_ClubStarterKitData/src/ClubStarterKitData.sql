@@ -1,6 +1,8 @@
 -- Schema of the ClubStarterKitData library for the MariaDB stand-in of SQL Server (database dbo):
 -- one table for each record class, with the keys, auto-increment columns and defaults that its
--- TableSchema declares, and the old Events table that UpdateTables copies into ClubEvents.
+-- TableSchema declares; the old Events table that UpdateTables copies into ClubEvents; the Topics and
+-- Albums tables and the Threads columns that only the stored procedures use; and the club's stored
+-- procedures that SPs.vb calls, each under a one-line comment that says what it does.
 
 CREATE TABLE Attendance (
     eventid INT NOT NULL,
@@ -199,6 +201,9 @@ CREATE TABLE Teams (
 
 CREATE TABLE Threads (
     threadid INT NOT NULL AUTO_INCREMENT,
+    topicid INT,
+    sticky BOOLEAN NOT NULL DEFAULT 0,
+    admin BOOLEAN NOT NULL DEFAULT 0,
     PRIMARY KEY (threadid)
 );
 
@@ -224,6 +229,7 @@ CREATE TABLE WebSettings (
 );
 
 CREATE TABLE Events (
+    id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
     starttime DATETIME,
     endtime DATETIME,
     title VARCHAR(500),
@@ -235,3 +241,232 @@ CREATE TABLE Events (
     TotalAttendance INT,
     CurrentAttendance INT
 );
+
+CREATE TABLE Topics (
+    topicid INT NOT NULL AUTO_INCREMENT,
+    title VARCHAR(255) NOT NULL,
+    PRIMARY KEY (topicid)
+);
+
+CREATE TABLE Albums (
+    id INT NOT NULL AUTO_INCREMENT,
+    ownerid CHAR(36) NOT NULL,
+    title VARCHAR(255) NOT NULL,
+    PRIMARY KEY (id)
+);
+
+-- The club's stored procedures. A parameter takes the place of a column of the same name in a
+-- procedure's body, so columns there are always named through their table.
+DELIMITER //
+
+-- Forum.
+
+-- All topics.
+CREATE PROCEDURE GetTopics()
+BEGIN
+    SELECT t.* FROM Topics t ORDER BY t.topicid;
+END//
+
+-- The topic's threads whose sticky and admin flags are the ones given.
+CREATE PROCEDURE GetThreads(topicid INT, sticky BOOLEAN, admin BOOLEAN)
+BEGIN
+    SELECT t.* FROM Threads t WHERE t.topicid = topicid AND t.sticky = sticky AND t.admin = admin ORDER BY t.threadid;
+END//
+
+-- The thread.
+CREATE PROCEDURE GetThread(threadid INT)
+BEGIN
+    SELECT t.* FROM Threads t WHERE t.threadid = threadid;
+END//
+
+-- Page pageNum (from 1) of the thread's messages by post date, newest first when sortDir is 'DESC', else oldest first.
+CREATE PROCEDURE GetThreadPage(threadid INT, pageNum INT, PageSize INT, sortDir VARCHAR(4))
+BEGIN
+    DECLARE skip INT DEFAULT (pageNum - 1) * PageSize;
+    IF sortDir = 'DESC' THEN
+        SELECT m.* FROM Messages m WHERE m.threadid = threadid ORDER BY m.postdate DESC, m.id DESC LIMIT skip, PageSize;
+    ELSE
+        SELECT m.* FROM Messages m WHERE m.threadid = threadid ORDER BY m.postdate, m.id LIMIT skip, PageSize;
+    END IF;
+END//
+
+-- A reply in the parent message's thread, or with parentmsgid 0 a new thread in the topic (admin flag as given) with this first message; returns the new message's id.
+CREATE PROCEDURE AddMessage(parentmsgid INT, memberid CHAR(36), body LONGTEXT, subject VARCHAR(255), admin BOOLEAN, topicid INT)
+BEGIN
+    DECLARE thread INT;
+    IF parentmsgid = 0 THEN
+        INSERT INTO Threads (topicid, admin) VALUES (topicid, admin);
+        SET thread = LAST_INSERT_ID();
+    ELSE
+        SET thread = (SELECT m.threadid FROM Messages m WHERE m.id = parentmsgid);
+    END IF;
+    INSERT INTO Messages (memberid, postdate, subject, body, threadid, parentmsgid, answer)
+        VALUES (memberid, NOW(), subject, body, thread, parentmsgid, FALSE);
+    SELECT LAST_INSERT_ID() AS id;
+END//
+
+-- Deletes the message.
+CREATE PROCEDURE DeleteMessage(id INT)
+BEGIN
+    DELETE FROM Messages WHERE Messages.id = id;
+END//
+
+-- The message.
+CREATE PROCEDURE GetMessage(id INT)
+BEGIN
+    SELECT m.* FROM Messages m WHERE m.id = id;
+END//
+
+-- Replaces the message's body and subject.
+CREATE PROCEDURE SaveEditMessage(id INT, body LONGTEXT, subject VARCHAR(255))
+BEGIN
+    UPDATE Messages m SET m.body = body, m.subject = subject WHERE m.id = id;
+END//
+
+-- The threads that the member watches.
+CREATE PROCEDURE GetWatchedThreads(memberid CHAR(36))
+BEGIN
+    SELECT t.* FROM Threads t JOIN MembersThreads mt ON mt.threadid = t.threadid
+    WHERE mt.memberid = memberid AND mt.watch ORDER BY t.threadid;
+END//
+
+-- Sets the member's lastread for the thread to now, adding the MembersThreads row when it is missing.
+CREATE PROCEDURE MarkThreadRead(threadid INT, memberid CHAR(36))
+BEGIN
+    UPDATE MembersThreads mt SET mt.lastread = NOW() WHERE mt.threadid = threadid AND mt.memberid = memberid;
+    IF ROW_COUNT() = 0 THEN
+        INSERT INTO MembersThreads (memberid, threadid, lastread) VALUES (memberid, threadid, NOW());
+    END IF;
+END//
+
+-- Moves the member's newmsgthreshold in MemberProfile to now.
+CREATE PROCEDURE MarkAllRead(memberid CHAR(36))
+BEGIN
+    UPDATE MemberProfile p SET p.newmsgthreshold = NOW() WHERE p.memberid = memberid;
+END//
+
+-- The members in the Moderators role.
+CREATE PROCEDURE ListModerators()
+BEGIN
+    SELECT u.UserId, u.UserName FROM aspnet_Users u
+    JOIN aspnet_UsersInRoles ur ON ur.UserId = u.UserId JOIN aspnet_Roles r ON r.RoleId = ur.RoleId
+    WHERE r.RoleName = 'Moderators' ORDER BY u.UserName;
+END//
+
+-- Members.
+
+-- The number of members for each first letter of their last name.
+CREATE PROCEDURE MemberCountByLetter()
+BEGIN
+    SELECT UPPER(LEFT(i.lastname, 1)) AS Letter, COUNT(*) AS Members FROM MemberInfo i
+    WHERE i.lastname <> '' GROUP BY UPPER(LEFT(i.lastname, 1)) ORDER BY Letter;
+END//
+
+-- The membership users that are approved (or not), with their MemberInfo names.
+CREATE PROCEDURE GetUsersByApproval(approved BOOLEAN)
+BEGIN
+    SELECT u.UserId, u.UserName, m.Email, m.IsApproved, i.firstname, i.lastname
+    FROM aspnet_Users u JOIN aspnet_Membership m ON m.UserId = u.UserId LEFT JOIN MemberInfo i ON i.memberid = u.UserId
+    WHERE m.IsApproved = approved ORDER BY u.UserName;
+END//
+
+-- All membership users, with their MemberInfo names.
+CREATE PROCEDURE GetUsersAll()
+BEGIN
+    SELECT u.UserId, u.UserName, m.Email, m.IsApproved, i.firstname, i.lastname
+    FROM aspnet_Users u JOIN aspnet_Membership m ON m.UserId = u.UserId LEFT JOIN MemberInfo i ON i.memberid = u.UserId
+    ORDER BY u.UserName;
+END//
+
+-- The member's first and last name, as outputs.
+CREATE PROCEDURE GetMembershipInfoFirstLastName(userid CHAR(36), OUT fname VARCHAR(50), OUT lname VARCHAR(50))
+BEGIN
+    SELECT i.firstname, i.lastname INTO fname, lname FROM MemberInfo i WHERE i.memberid = userid;
+END//
+
+-- Attendance, on the old Events table.
+
+-- Records the member's guests for the event, adding or replacing the Attendance row.
+CREATE PROCEDURE addAttendance(UserId CHAR(36), NumberofGuests INT, EventId INT)
+BEGIN
+    REPLACE INTO Attendance (eventid, member, numofguest) VALUES (EventId, UserId, NumberofGuests);
+END//
+
+-- The member's number of guests for the event as output (NULL when none is recorded).
+CREATE PROCEDURE GetUserAttendance(id INT, member CHAR(36), OUT UserAttendance INT)
+BEGIN
+    SET UserAttendance = (SELECT a.numofguest FROM Attendance a WHERE a.eventid = id AND a.member = member);
+END//
+
+-- The event's RSVP, TotalAttendance and CurrentAttendance as outputs.
+CREATE PROCEDURE GetAttendance(id INT, OUT RSVP BOOLEAN, OUT TotalAttendance INT, OUT CurrentAttendance INT)
+BEGIN
+    SELECT e.RSVP, e.TotalAttendance, e.CurrentAttendance INTO RSVP, TotalAttendance, CurrentAttendance FROM Events e WHERE e.id = id;
+END//
+
+-- Sets the event's CurrentAttendance.
+CREATE PROCEDURE AddEventsAttendance(EventId INT, CurrentAttendance INT)
+BEGIN
+    UPDATE Events e SET e.CurrentAttendance = CurrentAttendance WHERE e.id = EventId;
+END//
+
+-- Downloads.
+
+-- The downloads linked to the event.
+CREATE PROCEDURE DownloadsByEvent(eventid INT)
+BEGIN
+    SELECT d.* FROM Downloads d JOIN DownloadsInEvents de ON de.downloadid = d.id WHERE de.eventid = eventid ORDER BY d.id;
+END//
+
+-- The downloads linked to the news article (articleid is the newsid).
+CREATE PROCEDURE DownloadsByNews(articleid INT)
+BEGIN
+    SELECT d.* FROM Downloads d JOIN DownloadsInNews dn ON dn.downloadid = d.id WHERE dn.newsid = articleid ORDER BY d.id;
+END//
+
+-- Blog.
+
+-- The post's title as output.
+CREATE PROCEDURE GetBlogTitle(postid VARCHAR(50), OUT Title VARCHAR(800))
+BEGIN
+    SET Title = (SELECT p.Title FROM BlogPosts p WHERE p.postid = postid);
+END//
+
+-- Locations.
+
+-- The ids of the locations before and after id, as outputs (NULL at either end).
+CREATE PROCEDURE NextPrevLocation(id INT, OUT previd INT, OUT nextid INT)
+BEGIN
+    SET previd = (SELECT MAX(l.id) FROM Locations l WHERE l.id < id);
+    SET nextid = (SELECT MIN(l.id) FROM Locations l WHERE l.id > id);
+END//
+
+-- Page pageNum (from 1) of the locations, by id.
+CREATE PROCEDURE PagedLocationsList(pageNum INT, pageSize INT)
+BEGIN
+    DECLARE skip INT DEFAULT (pageNum - 1) * pageSize;
+    SELECT l.* FROM Locations l ORDER BY l.id LIMIT skip, pageSize;
+END//
+
+-- Albums.
+
+-- All albums of the owner.
+CREATE PROCEDURE AlbumList(userid CHAR(36))
+BEGIN
+    SELECT a.* FROM Albums a WHERE a.ownerid = userid ORDER BY a.id;
+END//
+
+-- Page pageNum (from 1) of the owner's albums, by id.
+CREATE PROCEDURE PagedAlbumList(ownerID CHAR(36), pageNum INT, pageSize INT)
+BEGIN
+    DECLARE skip INT DEFAULT (pageNum - 1) * pageSize;
+    SELECT a.* FROM Albums a WHERE a.ownerid = ownerID ORDER BY a.id LIMIT skip, pageSize;
+END//
+
+-- Page pageNum (from 1) of the owner's albums, by id, as PagedAlbumList.
+CREATE PROCEDURE PagedAlbumList1(ownerID CHAR(36), pageNum INT, pageSize INT)
+BEGIN
+    CALL PagedAlbumList(ownerID, pageNum, pageSize);
+END//
+
+DELIMITER ;

@@ -75,24 +75,6 @@ Public Class UpdateTablesTests
         Assert.Empty(ctl.FetchAll())
     End Sub
 
-    ''' <summary>Makes the old Events table anew and empty, since the button drops it.</summary>
-    Private Shared Sub NewEventsTable()
-        Db.Clear("ClubEvents")
-        DataService.ExecuteQuery(New QueryCommand("DROP TABLE IF EXISTS Events"))
-        DataService.ExecuteQuery(New QueryCommand("CREATE TABLE Events (starttime DATETIME, endtime DATETIME, title VARCHAR(500), " &
-            "description LONGTEXT, staticURL VARCHAR(500), photo INT, album INT, RSVP BOOLEAN, TotalAttendance INT, CurrentAttendance INT)"))
-    End Sub
-
-    Private Shared Sub AddEvent(ByVal title As String, ByVal description As String, ByVal start As DateTime)
-        Dim insert As New QueryCommand("INSERT INTO Events VALUES (@start, @end, @title, @description, @url, @photo, @album, @rsvp, @total, @current)")
-        Dim values As Object() = {start, start.AddHours(2), title, description, "old.htm", 3, 5, True, 20, 12}
-        Dim names As String() = {"@start", "@end", "@title", "@description", "@url", "@photo", "@album", "@rsvp", "@total", "@current"}
-        For i As Integer = 0 To names.Length - 1
-            insert.AddParameter(names(i), values(i))
-        Next
-        DataService.ExecuteQuery(insert)
-    End Sub
-
     Private Shared Function EventsTableExists() As Boolean
         Using reader As IDataReader = DataService.GetReader(New QueryCommand("SHOW TABLES LIKE 'Events'"))
             Return reader.Read()
