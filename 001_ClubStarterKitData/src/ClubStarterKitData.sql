@@ -170,12 +170,15 @@ CREATE TABLE Players (
 CREATE TABLE PlayersInStats (
     Gameid INT NOT NULL,
     PlayerID INT NOT NULL,
+    Goals INT NOT NULL DEFAULT 0,
+    Assists INT NOT NULL DEFAULT 0,
     PRIMARY KEY (Gameid, PlayerID)
 );
 
 CREATE TABLE PlayersInTeams (
     PlayerID INT NOT NULL,
-    PRIMARY KEY (PlayerID)
+    TeamID INT NOT NULL,
+    PRIMARY KEY (PlayerID, TeamID)
 );
 
 CREATE TABLE PollVotes (
@@ -196,6 +199,7 @@ CREATE TABLE SpamFlag (
 CREATE TABLE Teams (
     id INT NOT NULL AUTO_INCREMENT,
     SeasonID INT NOT NULL,
+    TeamName VARCHAR(50) NOT NULL,
     PRIMARY KEY (id)
 );
 
@@ -467,6 +471,67 @@ END//
 CREATE PROCEDURE PagedAlbumList1(ownerID CHAR(36), pageNum INT, pageSize INT)
 BEGIN
     CALL PagedAlbumList(ownerID, pageNum, pageSize);
+END//
+
+-- Sports. A game's season is the season of its home team (team1id).
+
+-- The id of the player's team (the player found by Players.MemKey) in the season.
+CREATE PROCEDURE PlayersTeamID(playermemkey CHAR(36), seasonid INT)
+BEGIN
+    SELECT t.id AS TeamID FROM Teams t JOIN PlayersInTeams pt ON pt.TeamID = t.id JOIN Players p ON p.id = pt.PlayerID
+    WHERE p.MemKey = playermemkey AND t.SeasonID = seasonid;
+END//
+
+-- The player's statistics in each game of the season, by date.
+CREATE PROCEDURE PlayersSeasonGameData(playermemkey CHAR(36), seasonid INT)
+BEGIN
+    SELECT g.id AS GameID, g.Dte, s.Goals, s.Assists FROM PlayersInStats s JOIN Players p ON p.id = s.PlayerID
+    JOIN Games g ON g.id = s.Gameid JOIN Teams t ON t.id = g.team1id
+    WHERE p.MemKey = playermemkey AND t.SeasonID = seasonid ORDER BY g.Dte;
+END//
+
+-- The player's statistics summed over the games of the season, with the number of games.
+CREATE PROCEDURE PlayerSynopsizedStatistics(player CHAR(36), season INT)
+BEGIN
+    SELECT COUNT(*) AS Games, COALESCE(SUM(s.Goals), 0) AS Goals, COALESCE(SUM(s.Assists), 0) AS Assists
+    FROM PlayersInStats s JOIN Players p ON p.id = s.PlayerID JOIN Games g ON g.id = s.Gameid JOIN Teams t ON t.id = g.team1id
+    WHERE p.MemKey = player AND t.SeasonID = season;
+END//
+
+-- The seasons in which a team of that name played, by start date; Selected marks the season of SelectedTeamID.
+CREATE PROCEDURE TeamSeasonsList(TeamName VARCHAR(50), SelectedTeamID INT)
+BEGIN
+    SELECT s.ID AS SeasonID, s.SimpleName, t.id AS TeamID, t.id = SelectedTeamID AS Selected
+    FROM Seasons s JOIN Teams t ON t.SeasonID = s.ID WHERE t.TeamName = TeamName ORDER BY s.StartDate;
+END//
+
+-- The teams of the season, by name.
+CREATE PROCEDURE SeasonsTeamList(seasonid INT)
+BEGIN
+    SELECT t.* FROM Teams t WHERE t.SeasonID = seasonid ORDER BY t.TeamName;
+END//
+
+-- The season's games that are complete, or not, by date.
+CREATE PROCEDURE SeasonGames(seasonid INT, completed BOOLEAN)
+BEGIN
+    SELECT g.* FROM Games g JOIN Teams t ON t.id = g.team1id WHERE t.SeasonID = seasonid AND g.IsComplete = completed ORDER BY g.Dte;
+END//
+
+-- The team's wins, losses and ties over its completed games; the scores are whole numbers held as strings.
+CREATE PROCEDURE TeamStats(teamid INT)
+BEGIN
+    SELECT COALESCE(SUM(r.own > r.other), 0) AS Wins, COALESCE(SUM(r.own < r.other), 0) AS Losses, COALESCE(SUM(r.own = r.other), 0) AS Ties
+    FROM (SELECT CAST(IF(g.team1id = teamid, g.team1score, g.team2score) AS SIGNED) AS own,
+                 CAST(IF(g.team1id = teamid, g.team2score, g.team1score) AS SIGNED) AS other
+          FROM Games g WHERE g.IsComplete AND (g.team1id = teamid OR g.team2id = teamid)) r;
+END//
+
+-- The statistics of the team's players in the game.
+CREATE PROCEDURE GameStatistics(gameid INT, teamid INT)
+BEGIN
+    SELECT s.PlayerID, p.MemKey, s.Goals, s.Assists FROM PlayersInStats s
+    JOIN PlayersInTeams pt ON pt.PlayerID = s.PlayerID JOIN Players p ON p.id = s.PlayerID
+    WHERE s.Gameid = gameid AND pt.TeamID = teamid ORDER BY s.PlayerID;
 END//
 
 DELIMITER ;

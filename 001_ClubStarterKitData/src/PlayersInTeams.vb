@@ -59,6 +59,17 @@ Public Class PlayersInTeams
             colvarPlayerID.IsReadOnly = False
             schema.Columns.Add(colvarPlayerID)
 
+            Dim colvarTeamID As New TableSchema.TableColumn(schema)
+            colvarTeamID.ColumnName = "TeamID"
+            colvarTeamID.DataType = DbType.Int32
+            colvarTeamID.MaxLength = 0
+            colvarTeamID.AutoIncrement = False
+            colvarTeamID.IsNullable = False
+            colvarTeamID.IsPrimaryKey = True
+            colvarTeamID.IsForeignKey = False
+            colvarTeamID.IsReadOnly = False
+            schema.Columns.Add(colvarTeamID)
+
             BaseSchema = schema
             'add this schema to the provider
             'so we can query it later
@@ -75,6 +86,7 @@ Public Class PlayersInTeams
         ''' </summary>
         Dim x As Integer
         Public Shared PlayerID As String = "PlayerID"
+        Public Shared TeamID As String = "TeamID"
     End Structure
     #End Region
 End Class

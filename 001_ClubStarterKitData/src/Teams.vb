@@ -70,6 +70,17 @@ Public Class Teams
             colvarSeasonID.IsReadOnly = False
             schema.Columns.Add(colvarSeasonID)
 
+            Dim colvarTeamName As New TableSchema.TableColumn(schema)
+            colvarTeamName.ColumnName = "TeamName"
+            colvarTeamName.DataType = DbType.String
+            colvarTeamName.MaxLength = 50
+            colvarTeamName.AutoIncrement = False
+            colvarTeamName.IsNullable = False
+            colvarTeamName.IsPrimaryKey = False
+            colvarTeamName.IsForeignKey = False
+            colvarTeamName.IsReadOnly = False
+            schema.Columns.Add(colvarTeamName)
+
             BaseSchema = schema
             'add this schema to the provider
             'so we can query it later
@@ -99,6 +110,7 @@ Public Class Teams
         Dim x As Integer
         Public Shared Id As String = "id"
         Public Shared SeasonID As String = "SeasonID"
+        Public Shared TeamName As String = "TeamName"
     End Structure
     #End Region
 End Class

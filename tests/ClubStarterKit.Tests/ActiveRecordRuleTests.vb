@@ -122,6 +122,7 @@ Public Class ActiveRecordRuleTests
         stats.Save()
         Dim onTeam As New PlayersInTeams()
         onTeam.SetColumnValue(PlayersInTeams.Columns.PlayerID, player.Id)
+        onTeam.SetColumnValue(PlayersInTeams.Columns.TeamID, home.Id)
         onTeam.Save()
         Assert.Single(game.PlayersInStatsRecords())
         Assert.Single(player.PlayersInStatsRecords())
@@ -147,6 +148,7 @@ Public Class ActiveRecordRuleTests
     Private Shared Function NewTeam(ByVal seasonId As Integer) As Teams
         Dim team As New Teams()
         team.SetColumnValue(Teams.Columns.SeasonID, seasonId)
+        team.SetColumnValue(Teams.Columns.TeamName, "Lions")
         team.Save()
         Return team
     End Function
