@@ -13,6 +13,7 @@ Public Class UpdateTablesTests
         NewEventsTable()
         AddEvent("Match", "Home game", Day1)
         AddEvent("Party", "End of season", Day1.AddDays(7))
+        Db.Exec("UPDATE Events SET staticURL = NULL WHERE title = 'Party'")
         Using window As New UpdateTables.Form1()
             window.Show()
             window.Controls.OfType(Of Button)().Single().PerformClick()
@@ -25,7 +26,8 @@ Public Class UpdateTablesTests
         Assert.Equal({Day1, Day1.AddHours(2)}, {first.Starttime, first.Endtime})
         Assert.Equal({3, 5, 20, 12}, {first.Photo, first.Album, first.TotalAttendance, first.CurrentAttendance})
         Assert.True(first.Rsvp)
-        Assert.Equal({"", "", ""}, {first.StaticURL, first.LocationName, first.LocationDirections})
+        Assert.Equal({"old.htm", "", ""}, {first.StaticURL, first.LocationName, first.LocationDirections})
+        Assert.Equal("", copied(1).StaticURL)
         Assert.False(EventsTableExists())
     End Sub
 
