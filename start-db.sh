@@ -26,7 +26,7 @@ SQL="mariadb --no-defaults --socket=$SOCK -u root"
 if [ -z "$($SQL -N -e "SHOW DATABASES LIKE 'dbo'")" ]; then
     $SQL -e "CREATE DATABASE dbo; CREATE USER IF NOT EXISTS club@'127.0.0.1' IDENTIFIED BY 'club';
              GRANT ALL ON dbo.* TO club@'127.0.0.1'"
-    for f in 001_ClubStarterKitData/src/*.sql 002_UpdateTables/src/*.sql stubs/*.sql; do
+    for f in ClubStarterKitData/src/*.sql UpdateTables/src/*.sql stubs/*.sql; do
         [ -f "$f" ] && $SQL dbo <"$f"
     done
 fi
